@@ -838,8 +838,8 @@ Public Class PCLinkLib_Connect
                     ' whatever UserNo was given. ProjectNo is compared whole here, unlike the
                     ' four-digit check used when connecting.
                     If mInfo.ProjectNo = "3261" AndAlso mInfo.SubModel.ToUpper = "E" Then
-                        myMeter.ClearAllRecords(MeterUserNo.A)
-                        myMeter.ClearAllRecords(MeterUserNo.B)
+                        myMeter.ClearAllRecords(MeterUserNo.User1)
+                        myMeter.ClearAllRecords(MeterUserNo.User2)
                     Else
                         myMeter.ClearAllRecords(mUserNo)
                     End If
@@ -982,8 +982,8 @@ Public Class PCLinkLib_Connect
                 bCombine = True '050421   此段移到此處 用於記錄 不分A B user資料
             End If
             If bCombine Then
-                iU = CInt(myMeter.GetRecordAmount(MeterUserNo.A))
-                iU2 = CInt(myMeter.GetRecordAmount(MeterUserNo.B))
+                iU = CInt(myMeter.GetRecordAmount(MeterUserNo.User1))
+                iU2 = CInt(myMeter.GetRecordAmount(MeterUserNo.User2))
                 iTotal = iU + iU2
                 ' A count of 65535 is treated the same as zero, as no data. Negative counts are
                 ' reported as a library error.
@@ -1020,7 +1020,7 @@ Public Class PCLinkLib_Connect
                             row("PMeasuredStatus") = 3
                             row("SMeasuredStatus") = 3
                             ' Group 1 and group 2 are passed as the user number.
-                            Dim o As Object = myMeter.GetRecord(i, iGroup) 'Record (i, MeterUserNo.B = 2)
+                            Dim o As Object = myMeter.GetRecord(i, iGroup) 'Record (i, MeterUserNo.User2 = 2)
                             '取出資料
                             If o IsNot Nothing Then
                                 Dim dt_date As DateTime
@@ -1134,7 +1134,7 @@ Public Class PCLinkLib_Connect
                         row("SaveDTime") = " "
                         row("PMeasuredStatus") = 3
                         row("SMeasuredStatus") = 3
-                        Dim o As Object = myMeter.GetRecord(i, userNo) 'Record (i, MeterUserNo.B = 2)
+                        Dim o As Object = myMeter.GetRecord(i, userNo) 'Record (i, MeterUserNo.User2 = 2)
 
                         If o IsNot Nothing Then
 

@@ -91,7 +91,7 @@ Public Class UserProfile
         TT_UserProfile.SetToolTip(PB_Save, MainForm.Default.rm.GetString("Save"))
     End Sub
 
-    Private Sub AdjustObj()
+    Friend Sub AdjustObj()
         ' Columns and rows are cleared first so this can run again after a successful save to
         ' rebuild the grid from stored settings.
         dataGridView1.Columns.Clear()
