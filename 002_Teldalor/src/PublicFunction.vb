@@ -24,9 +24,16 @@ Module PublicFunction
         End Get
     End Property
 
+    ''' <summary>
+    ''' The one rule by which typed values are read as numbers.
+    ''' </summary>
+    Private Function TryParseValue(ByVal s As String, ByRef d As Double) As Boolean
+        Return Double.TryParse(s, NumberStyles.Float, CultureInfo.CurrentCulture, d)
+    End Function
+
     Friend Function IsNumeric(ByVal s As String) As Boolean
         Dim d As Double
-        Return Double.TryParse(s, NumberStyles.Float, CultureInfo.CurrentCulture, d)
+        Return TryParseValue(s, d)
     End Function
 
     ''' <summary>
@@ -35,7 +42,7 @@ Module PublicFunction
     Friend Function IsInteger(ByVal s As String, ByRef isInt As Boolean) As Boolean
         Dim d As Double
         isInt = False
-        If Not Double.TryParse(s, NumberStyles.Float, CultureInfo.CurrentCulture, d) Then Return False
+        If Not TryParseValue(s, d) Then Return False
         isInt = (d = Math.Truncate(d))
         Return True
     End Function
@@ -49,7 +56,7 @@ Module PublicFunction
 
     Friend Function CheckValueRange(ByVal s As String, ByVal min As Double, ByVal max As Double) As Boolean
         Dim d As Double
-        If Not Double.TryParse(s, NumberStyles.Float, CultureInfo.CurrentCulture, d) Then Return False
+        If Not TryParseValue(s, d) Then Return False
         Return d >= min AndAlso d <= max
     End Function
 
