@@ -182,7 +182,8 @@ Public Module GetDBData
         Dim oValue As Object = dr_Now_UserProfile(getUserProfileLoAndUp(setNo, bUpper))
         If IsDBNull(oValue) Then Return "0"
         If isBGmmol(setNo) Then Return Round4To5(Convert.ToDouble(oValue) / 18).ToString()
-        Return Convert.ToDouble(oValue).ToString()
+        ' A REAL column comes back as a Single: its own text is the value as saved (36.1, not 36.0999...).
+        Return oValue.ToString()
     End Function
 
     ''' <summary>

@@ -41,6 +41,7 @@ Public Class ProfileTests
         up.TB_Weight.Text = "70"
         up.RB_Female.Checked = True
         Grid(f)(1, 0).Value = "80"
+        Grid(f)(1, 5).Value = "36.1"
         Click(up.PB_Save)
         Assert.Equal({"Saved."}, Messages)
         Assert.Equal("Ann O'Neil", f.LB_UserName.Text)
@@ -50,7 +51,7 @@ Public Class ProfileTests
 
         f.Close()
         Dim again As MainForm = ShowMainForm()
-        Assert.Equal({"O'Neil01", "Ann O'Neil", "180.3", "70.0", "80"}, {again.UP_UserProfile.TB_UserID.Text, again.UP_UserProfile.TB_UserName.Text, again.UP_UserProfile.TB_Height.Text, again.UP_UserProfile.TB_Weight.Text, Grid(again)(1, 0).Value})
+        Assert.Equal({"O'Neil01", "Ann O'Neil", "180.3", "70.0", "80", "36.1"}, {again.UP_UserProfile.TB_UserID.Text, again.UP_UserProfile.TB_UserName.Text, again.UP_UserProfile.TB_Height.Text, again.UP_UserProfile.TB_Weight.Text, Grid(again)(1, 0).Value, Grid(again)(1, 5).Value})
         Assert.True(again.UP_UserProfile.RB_Female.Checked)
     End Sub
 
