@@ -93,7 +93,8 @@ Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Writes the current user's Gen, AC and PC targets of each blood measure that MPShow enables.
+    ''' Writes the current user's Gen, AC and PC targets of the first blood measure that MPShow
+    ''' enables (glucose where it is enabled): the meter keeps one range per slot.
     ''' </summary>
     Private Sub BT_WriteTarget_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BT_WriteTarget.Click
         Dim dt As New DataTable
@@ -105,6 +106,7 @@ Public Class MainForm
                 Dim mMeasure As GetDBData.Meter_Measure = DB2LocalResource_2(CType(CInt(r("Value")), GetDBData.MeasureType), index, False)
                 dt.Rows.Add(CInt(mMeasure.measureType).ToString(), dr_Now_UserProfile(getUserProfileLoAndUp(mMeasure.measureType, False)).ToString(), dr_Now_UserProfile(getUserProfileLoAndUp(mMeasure.measureType, True)).ToString())
             Next
+            Exit For
         Next
         Select Case pcLink.setTaregt(dt)
             Case 1

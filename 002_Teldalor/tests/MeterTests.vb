@@ -185,7 +185,7 @@ Public Class MeterTests
         f.BT_DownloadTarget.PerformClick()
         Assert.Equal(5, f.DGV_Records.Rows.Count)
         Assert.Equal("60", Grid(f)(1, 0).Value)
-        getDataTable("UPDATE UserProfile SET TargetBG_PC_L = 95, TargetUA_PC_L = 95")
+        getDataTable("UPDATE UserProfile SET TargetBG_PC_L = 95")
         getNowUserProfile()
         f.BT_WriteTarget.PerformClick()
         f.BT_SetClock.PerformClick()
