@@ -1122,7 +1122,9 @@ Public Class PCLinkLib_Connect
                     End If
                     DLS.ProgressBar1.Maximum = iTotal
                     DLS.Show()
-                    For i As Integer = 0 To iTotal - 1
+                    ' A merge below can raise iTotal, so the bound is read again on every pass.
+                    Dim i As Integer = 0
+                    Do While i < iTotal
                         DLS.setContent(MainForm.rm.GetString("Download") & "...")
                         row = dt.NewRow
                         row("UserNo") = 0
@@ -1200,7 +1202,7 @@ Public Class PCLinkLib_Connect
                                 dt.Rows.Add(row)
                             Else
                                 MessageBox.Show(MainForm.rm.GetString("Msg_ReadMeterData"), MainForm.APP_Title)
-                                Exit For
+                                Exit Do
                             End If
                             ' Two adjacent rows with the same MDate and MTime, where the later one
                             ' has PMeterSlotType 3, form one two-part reading. The later row's
@@ -1227,9 +1229,10 @@ Public Class PCLinkLib_Connect
                             End If
                         Else
                             MessageBox.Show(MainForm.rm.GetString("Msg_ReadMeterData"), MainForm.APP_Title)
-                            Exit For
+                            Exit Do
                         End If
-                    Next
+                        i += 1
+                    Loop
                     ' This applies only after the extra record was added above. If no merge
                     ' consumed it, the last row is that extra record and is removed, leaving one
                     ' row.

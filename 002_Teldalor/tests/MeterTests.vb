@@ -64,7 +64,7 @@ Public Class MeterTests
     End Sub
 
     <Fact>
-    Public Sub DownLoad_OfOneRecordStillMergesItsSecondPart()
+    Public Sub DownLoad_OfFewerRecordsThanTheMeterHoldsStillMergesTheirSecondParts()
         WriteMeter("4238", HID, "<User No=""1"">" &
             "<BloodGlucose2in1 MeasureDateTime=""2026-12-14T07:00:00"" BloodPara1=""Strip"" BloodPara2=""Glucose"" Glucose=""120"" />" &
             "<BloodGlucose2in1 MeasureDateTime=""2026-12-14T07:00:00"" BloodPara1=""3"" BloodPara2=""UA"" Glucose=""6"" />" &
@@ -75,6 +75,10 @@ Public Class MeterTests
         WriteMeter("4238", HID, Records)
         Assert.True(Connected().DownLoad(0, 1, dt))
         Assert.Equal({"95 0"}, Cells(dt, "PValue1", "SValue1"))
+        Dim pairs As String = String.Concat({"07", "08", "09"}.Select(Function(h) $"<BloodGlucose2in1 MeasureDateTime=""2026-12-14T{h}:00:00"" BloodPara1=""Strip"" BloodPara2=""Glucose"" Glucose=""1{h}"" /><BloodGlucose2in1 MeasureDateTime=""2026-12-14T{h}:00:00"" BloodPara1=""3"" BloodPara2=""UA"" Glucose=""{h}"" />"))
+        WriteMeter("4238", HID, "<User No=""1"">" & pairs & "</User>")
+        Assert.True(Connected().DownLoad(0, 2, dt))
+        Assert.Equal({"109 9", "108 8"}, Cells(dt, "PValue1", "SValue1"))
     End Sub
 
     <Fact>
