@@ -524,6 +524,7 @@ Public Class UserProfile
 
         ' fill whole area with gradient brush
         e.Graphics.FillRectangle(myBrush, e.ClipRectangle)
+        myBrush.Dispose()
 
     End Sub
 
