@@ -1321,16 +1321,9 @@ Public Class PCLinkLib_Connect
                                 Dim ihigh As Int32 = 0
                                 Dim mMeasure_PX As GetDBData.Meter_Measure = DB2LocalResource_2(mMeasure.measureType, index, False)
                                 If mMeasure_PX.Name IsNot Nothing AndAlso mMeasure_PX.Name <> String.Empty Then
-                                    ' ihigh is passed into the lowValue parameter and ilow into
-                                    ' HighValue, so ihigh ends up holding the lower bound. The
-                                    ' save call below passes them in the same crossed order to a
-                                    ' function whose parameters are (lowRang, highRange), so the
-                                    ' two swaps cancel and the lower bound is saved under the _L
-                                    ' name. Changing the order in only one of the two calls would
-                                    ' store the bounds reversed.
-                                    Select Case ReadBGTargetRange(mMeasure_PX.measureType, ihigh, ilow)
+                                    Select Case ReadBGTargetRange(mMeasure_PX.measureType, ilow, ihigh)
                                         Case PublicFunction.ReadWriteTargetRange.pass
-                                            SaveUserProfile(getUserProfileParameters_TargetRange(mMeasure_PX.measureType, ihigh, ilow))
+                                            SaveUserProfile(getUserProfileParameters_TargetRange(mMeasure_PX.measureType, ilow, ihigh))
                                     End Select
                                 End If
                             Next
@@ -1360,7 +1353,7 @@ Public Class PCLinkLib_Connect
     ''' _L and _U names for the measure and its Gen, AC or PC variant. Any other type returns
     ''' Nothing.
     ''' </summary>
-    Private Function getUserProfileParameters_TargetRange(ByVal measureType As GetDBData.MeasureType, lowRang As Int32, highRange As Int32) As DataTable
+    Private Function getUserProfileParameters_TargetRange(ByVal measureType As GetDBData.MeasureType, lowRange As Int32, highRange As Int32) As DataTable
         Dim dt As New DataTable
         dt.Columns.Add("Name", GetType(String))
         dt.Columns.Add("Value", GetType(String))
@@ -1368,69 +1361,69 @@ Public Class PCLinkLib_Connect
         dt.Rows.Add("UserNo", dr_Now_UserProfile("UserNo").ToString)
         Select Case measureType
             Case GetDBData.MeasureType.Glucose_Gen
-                dt.Rows.Add("TargetBG_L", lowRang.ToString)
+                dt.Rows.Add("TargetBG_L", lowRange.ToString)
                 dt.Rows.Add("TargetBG_U", highRange.ToString)
             Case GetDBData.MeasureType.Ketone_Gen
-                dt.Rows.Add("TargetKetone_L", lowRang.ToString)
+                dt.Rows.Add("TargetKetone_L", lowRange.ToString)
                 dt.Rows.Add("TargetKetone_U", highRange.ToString)
             Case GetDBData.MeasureType.CHOL_Gen
-                dt.Rows.Add("TargetCHOL_L", lowRang.ToString)
+                dt.Rows.Add("TargetCHOL_L", lowRange.ToString)
                 dt.Rows.Add("TargetCHOL_U", highRange.ToString)
             Case GetDBData.MeasureType.UA_Gen
-                dt.Rows.Add("TargetUA_L", lowRang.ToString)
+                dt.Rows.Add("TargetUA_L", lowRange.ToString)
                 dt.Rows.Add("TargetUA_U", highRange.ToString)
             Case GetDBData.MeasureType.Lactate_Gen
-                dt.Rows.Add("TargetLAC_L", lowRang.ToString)
+                dt.Rows.Add("TargetLAC_L", lowRange.ToString)
                 dt.Rows.Add("TargetLAC_U", highRange.ToString)
             Case GetDBData.MeasureType.Hb_Gen
-                dt.Rows.Add("TargetHb_L", lowRang.ToString)
+                dt.Rows.Add("TargetHb_L", lowRange.ToString)
                 dt.Rows.Add("TargetHb_U", highRange.ToString)
             Case GetDBData.MeasureType.HCT_Gen
-                dt.Rows.Add("TargetHCT_L", lowRang.ToString)
+                dt.Rows.Add("TargetHCT_L", lowRange.ToString)
                 dt.Rows.Add("TargetHCT_U", highRange.ToString)
 
             Case GetDBData.MeasureType.Glucose_AC
-                dt.Rows.Add("TargetBG_AC_L", lowRang.ToString)
+                dt.Rows.Add("TargetBG_AC_L", lowRange.ToString)
                 dt.Rows.Add("TargetBG_AC_U", highRange.ToString)
             Case GetDBData.MeasureType.Ketone_AC
-                dt.Rows.Add("TargetKetone_AC_L", lowRang.ToString)
+                dt.Rows.Add("TargetKetone_AC_L", lowRange.ToString)
                 dt.Rows.Add("TargetKetone_AC_U", highRange.ToString)
             Case GetDBData.MeasureType.CHOL_AC
-                dt.Rows.Add("TargetCHOL_AC_L", lowRang.ToString)
+                dt.Rows.Add("TargetCHOL_AC_L", lowRange.ToString)
                 dt.Rows.Add("TargetCHOL_AC_U", highRange.ToString)
             Case GetDBData.MeasureType.UA_AC
-                dt.Rows.Add("TargetUA_AC_L", lowRang.ToString)
+                dt.Rows.Add("TargetUA_AC_L", lowRange.ToString)
                 dt.Rows.Add("TargetUA_AC_U", highRange.ToString)
             Case GetDBData.MeasureType.Lactate_AC
-                dt.Rows.Add("TargetLAC_AC_L", lowRang.ToString)
+                dt.Rows.Add("TargetLAC_AC_L", lowRange.ToString)
                 dt.Rows.Add("TargetLAC_AC_U", highRange.ToString)
             Case GetDBData.MeasureType.Hb_AC
-                dt.Rows.Add("TargetHb_AC_L", lowRang.ToString)
+                dt.Rows.Add("TargetHb_AC_L", lowRange.ToString)
                 dt.Rows.Add("TargetHb_AC_U", highRange.ToString)
             Case GetDBData.MeasureType.HCT_AC
-                dt.Rows.Add("TargetHCT_AC_L", lowRang.ToString)
+                dt.Rows.Add("TargetHCT_AC_L", lowRange.ToString)
                 dt.Rows.Add("TargetHCT_AC_U", highRange.ToString)
 
             Case GetDBData.MeasureType.Glucose_PC
-                dt.Rows.Add("TargetBG_PC_L", lowRang.ToString)
+                dt.Rows.Add("TargetBG_PC_L", lowRange.ToString)
                 dt.Rows.Add("TargetBG_PC_U", highRange.ToString)
             Case GetDBData.MeasureType.Ketone_PC
-                dt.Rows.Add("TargetKetone_PC_L", lowRang.ToString)
+                dt.Rows.Add("TargetKetone_PC_L", lowRange.ToString)
                 dt.Rows.Add("TargetKetone_PC_U", highRange.ToString)
             Case GetDBData.MeasureType.CHOL_PC
-                dt.Rows.Add("TargetCHOL_PC_L", lowRang.ToString)
+                dt.Rows.Add("TargetCHOL_PC_L", lowRange.ToString)
                 dt.Rows.Add("TargetCHOL_PC_U", highRange.ToString)
             Case GetDBData.MeasureType.UA_PC
-                dt.Rows.Add("TargetUA_PC_L", lowRang.ToString)
+                dt.Rows.Add("TargetUA_PC_L", lowRange.ToString)
                 dt.Rows.Add("TargetUA_PC_U", highRange.ToString)
             Case GetDBData.MeasureType.Lactate_PC
-                dt.Rows.Add("TargetLAC_PC_L", lowRang.ToString)
+                dt.Rows.Add("TargetLAC_PC_L", lowRange.ToString)
                 dt.Rows.Add("TargetLAC_PC_U", highRange.ToString)
             Case GetDBData.MeasureType.Hb_PC
-                dt.Rows.Add("TargetHb_PC_L", lowRang.ToString)
+                dt.Rows.Add("TargetHb_PC_L", lowRange.ToString)
                 dt.Rows.Add("TargetHb_PC_U", highRange.ToString)
             Case GetDBData.MeasureType.HCT_PC
-                dt.Rows.Add("TargetHCT_PC_L", lowRang.ToString)
+                dt.Rows.Add("TargetHCT_PC_L", lowRange.ToString)
                 dt.Rows.Add("TargetHCT_PC_U", highRange.ToString)
             Case Else
                 Return Nothing
@@ -1526,8 +1519,8 @@ Public Class PCLinkLib_Connect
                     Dim BG_Type As Int32 = CInt(mRow("BG_Type").ToString)
                     ' Bounds are floored to whole numbers: 70.9 becomes 70 and -0.5 becomes -1.
                     ' CDbl parses with the current culture.
-                    Dim Y As Int32 = CInt(Math.Floor(CDbl(mRow("Lower_Value").ToString)))
-                    Dim X As Int32 = CInt(Math.Floor(CDbl(mRow("Upper_Value").ToString)))
+                    Dim iLow As Int32 = CInt(Math.Floor(CDbl(mRow("Lower_Value").ToString)))
+                    Dim iHigh As Int32 = CInt(Math.Floor(CDbl(mRow("Upper_Value").ToString)))
                     Dim bpType As TeldaLor.PcLink.Meter.Record.BloodParameter1
                     Select Case BG_Type
                         Case GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.HCT_Gen
@@ -1545,7 +1538,7 @@ Public Class PCLinkLib_Connect
                     If bIsCable = Connectby.cable OrElse bIsCable = Connectby.V2_3 Then
                         ' Every row is written even after an earlier write failed; the results are
                         ' combined below.
-                        aryList.Add(CType(myMeter, GenBgmMeter).WriteBGTargetRange(bpType, Y, X))
+                        aryList.Add(CType(myMeter, GenBgmMeter).WriteBGTargetRange(bpType, iLow, iHigh))
                     End If
                 Next
                 For i As Int32 = 0 To aryList.Count - 1
