@@ -304,14 +304,13 @@ Public Class PCLinkLib_Connect
         ' number, and the first one that answers the handshake is used. Names are reduced to their
         ' digits, so "COM12" becomes 12; names with no digits leave iPort at 0 and are skipped.
         If ComPort <= 0 Then
-            Dim LPSS As New List(Of String)
+            Dim LPSS As List(Of String)
             If bIsCable = Connectby.cable Then
                 LPSS = PublicFunction.getTeldalor_COM_Port_List()
             Else
                 LPSS = PublicFunction.getBluetooth_COM_Port_List()
             End If
             Dim iCOM As New List(Of Int16)
-            iCOM.Clear()
             For Each f As String In LPSS
                 Dim iCode As String = Regex.Replace(f, "[^0-9]", "")
                 Int32.TryParse(iCode, iPort)
@@ -658,12 +657,9 @@ Public Class PCLinkLib_Connect
         Try
             If connectBaudRateType = BaudRateType.Baud0 Then
                 Dim baudrate As BaudRateType = BaudRateType.Baud0
-                Dim availableBaudrates = CType([Enum].GetValues(GetType(BaudRateType)), BaudRateType())
                 Dim iFrom As Integer = 0
-                Dim iTo As Integer = 0
+                Dim iTo As Integer = 1
                 sMeterID = sMeterID.ToUpper
-                iFrom = 0
-                iTo = 1
                 Try
                     ' iFrom and iTo limit the scan to indexes 0 and 1, so only 19200 and 9600 are
                     ' tried. The later branches are reached only if the bounds change.
@@ -1211,7 +1207,7 @@ Public Class PCLinkLib_Connect
                             ' rows carry slot type "0" and are never merged.
                             If dt.Rows.Count >= 2 Then
                                 If dt.Rows(dt.Rows.Count - 2)("MDate").ToString = dt.Rows(dt.Rows.Count - 1)("MDate").ToString AndAlso dt.Rows(dt.Rows.Count - 2)("MTime").ToString = dt.Rows(dt.Rows.Count - 1)("MTime").ToString Then
-                                    If dt.Rows(dt.Rows.Count - 1)("PMeterSlotType").ToString = CType(3, Int32).ToString Then
+                                    If dt.Rows(dt.Rows.Count - 1)("PMeterSlotType").ToString = "3" Then
                                         bHasReadData = True
                                         dt.Rows(dt.Rows.Count - 2)("SMPType") = dt.Rows(dt.Rows.Count - 1)("PParasSubType").ToString
                                         dt.Rows(dt.Rows.Count - 2)("SValue1") = dt.Rows(dt.Rows.Count - 1)("PValue1").ToString
