@@ -168,8 +168,8 @@ Public Class UserProfile
             '新增Range區域
             dataGridView1.Rows.Add(New String() {drSD("Display").ToString()})
 
-            Dim dgvcTarget As New DataGridViewTextBoxCell
-            dgvcTarget.Value = getUserProfil_TargerRange(setNO, False)
+            Dim dgvcLower As New DataGridViewTextBoxCell
+            dgvcLower.Value = getUserProfil_TargerRange(setNO, False)
 
             ' Cells(0).Tag is stored as a string and parsed back with Convert.ToInt32 everywhere
             ' it is read.
@@ -178,7 +178,7 @@ Public Class UserProfile
             ' Cells 1 and 2 are replaced by fresh cells so each can carry its own Tag and ReadOnly
             ' state. Column 1 takes the False variant and column 2 the True variant, matching
             ' getUserProfileParameters.
-            dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(1) = dgvcTarget
+            dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(1) = dgvcLower
             dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(1).Tag = setNO
 
             Select Case setNO
@@ -188,15 +188,14 @@ Public Class UserProfile
                     dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(1).ReadOnly = True
             End Select
 
-            Dim dgvcLower As New DataGridViewTextBoxCell
-            dgvcLower.Value = getUserProfil_TargerRange(setNO, True)
-            dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(2) = dgvcLower
+            Dim dgvcUpper As New DataGridViewTextBoxCell
+            dgvcUpper.Value = getUserProfil_TargerRange(setNO, True)
+            dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(2) = dgvcUpper
             dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(2).Tag = setNO
 
-            Dim dgvcUpper As New DataGridViewTextBoxCell
-            ' Column 3 receives the unit name for the setting, not a bound.
-            dgvcUpper.Value = setunitName
-            dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(3) = dgvcUpper
+            Dim dgvcUnit As New DataGridViewTextBoxCell
+            dgvcUnit.Value = setunitName
+            dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(3) = dgvcUnit
 
             tempHeight = tempHeight + dataGridView1.Rows(dataGridView1.Rows.Count - 1).Height
         Next
@@ -356,7 +355,7 @@ Public Class UserProfile
                 'Upper
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(35, True), s})
             Else
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, True), s.ToString})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, True), s})
             End If
         Next
         Return tmp
@@ -460,7 +459,6 @@ Public Class UserProfile
         Next
 
 
-        isSucess = False
         Dim dt As DataTable = getUserProfileParameters()
         isSucess = SaveUserProfile(dt)
         If (isSucess = True) Then
@@ -477,15 +475,15 @@ Public Class UserProfile
     End Sub
 
     ''' <summary>
-    ''' p_2 is the row's setting number. When checkUnit_Decimal accepts it, any value IsInteger
+    ''' setNo is the row's setting number. When checkUnit_Decimal accepts it, any value IsInteger
     ''' accepts passes. Otherwise only integers pass and a message is shown. When IsInteger itself
     ''' rejects the value, False is returned with no message.
     ''' </summary>
-    Private Function check_intFloat(ByVal p As String, ByVal p_2 As Integer) As Boolean
-        Dim bRes As Boolean = checkUnit_Decimal(p, p_2)
+    Private Function check_intFloat(ByVal s As String, ByVal setNo As Integer) As Boolean
+        Dim bRes As Boolean = checkUnit_Decimal(s, setNo)
         Dim bRet As Boolean = False
         Dim isInt As Boolean = False
-        bRet = IsInteger(p, isInt)
+        bRet = IsInteger(s, isInt)
         If bRet Then
             '需要判斷是否為小數點
             If bRes = True Then
@@ -528,8 +526,8 @@ Public Class UserProfile
 
     End Sub
 
-    Private Function Compare2Num(ByVal low As String, ByVal height As String) As String
-        If Convert.ToSingle(low) > Convert.ToSingle(height) Then
+    Private Function Compare2Num(ByVal low As String, ByVal high As String) As String
+        If Convert.ToSingle(low) > Convert.ToSingle(high) Then
             Return MainForm.Default.rm.GetString("MSG_Upper_Lower")
         End If
 
@@ -542,7 +540,7 @@ Public Class UserProfile
         If PublicFunction.IsNumeric(TB_Height.Text) Then
             ' The rounded text replaces the user's entry before the range check, so it stays
             ' rewritten even when the check then fails.
-            TB_Height.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Height.Text.ToString)))
+            TB_Height.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Height.Text)))
             Dim height As Double = 0
 
             If Double.TryParse(TB_Height.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, height) Then
@@ -568,7 +566,7 @@ Public Class UserProfile
 
         If PublicFunction.IsNumeric(TB_Height1.Text) Then
             ' Same rounding and 0 to 999 check as height, applied to the inch box.
-            TB_Height1.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Height1.Text.ToString)))
+            TB_Height1.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Height1.Text)))
             Dim height1 As Double = 0
 
             If Double.TryParse(TB_Height1.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, height1) Then
@@ -594,7 +592,7 @@ Public Class UserProfile
 
         If PublicFunction.IsNumeric(TB_Weight.Text) Then
             ' Same rounding and 0 to 999 check as height, applied to weight.
-            TB_Weight.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Weight.Text.ToString)))
+            TB_Weight.Text = Convert.ToString(Round4To5(Convert.ToSingle(TB_Weight.Text)))
             Dim weight As Double = 0
 
             If Double.TryParse(TB_Weight.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, weight) Then
@@ -668,19 +666,19 @@ Public Class UserProfile
 
                 If bCheck = True Then
                     If e.ColumnIndex = 1 Then
-                        Dim Lower As String
+                        Dim Upper As String
 
-                        Lower = dataGridView1.Rows(e.RowIndex).Cells(2).Value.ToString()
+                        Upper = dataGridView1.Rows(e.RowIndex).Cells(2).Value.ToString()
                         ' Editing column 1 is compared against the value currently in column 2,
                         ' and editing column 2 against column 1. Equal bounds pass.
-                        If Convert.ToSingle(newStr) > Convert.ToSingle(Lower) Then
+                        If Convert.ToSingle(newStr) > Convert.ToSingle(Upper) Then
                             bCheck = False
                         End If
                     Else
-                        Dim Upper As String
+                        Dim Lower As String
 
-                        Upper = dataGridView1.Rows(e.RowIndex).Cells(1).Value.ToString()
-                        If Convert.ToSingle(Upper) > Convert.ToSingle(newStr) Then
+                        Lower = dataGridView1.Rows(e.RowIndex).Cells(1).Value.ToString()
+                        If Convert.ToSingle(Lower) > Convert.ToSingle(newStr) Then
                             bCheck = False
                         End If
                     End If
