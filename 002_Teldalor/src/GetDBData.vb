@@ -181,7 +181,7 @@ Public Module GetDBData
     Friend Function getUserProfil_TargerRange(ByVal setNo As Integer, ByVal bUpper As Boolean) As String
         Dim oValue As Object = dr_Now_UserProfile(getUserProfileLoAndUp(setNo, bUpper))
         If IsDBNull(oValue) Then Return "0"
-        If isBGmmol(setNo) Then Return Round4To5(Convert.ToDouble(oValue) / 18).ToString()
+        If isBGmmol(setNo) Then Return Round4To5(Convert.ToDouble(oValue) / MgdlPerMmol).ToString()
         ' A REAL column comes back as a Single: its own text is the value as saved (36.1, not 36.0999...).
         Return oValue.ToString()
     End Function

@@ -13,7 +13,7 @@ Module PublicFunction
 
     Private Const CmPerInch As Double = 2.54
     Private Const KgPerPound As Double = 0.45359237
-    Private Const MgdlPerMmol As Double = 18
+    Friend Const MgdlPerMmol As Double = 18
 
     ''' <summary>
     ''' The Meter table: each model's MeterID and its Spec limits.

@@ -184,7 +184,7 @@ Public Class UserProfile
             Select Case setNO
                 ' For these setting numbers only the column 1 cell is locked; column 2 stays
                 ' editable.
-                Case 1, 18, 19, 20, 2, 21, 22, 23
+                Case MeasureType.Ketone, MeasureType.Ketone_Gen, MeasureType.Ketone_AC, MeasureType.Ketone_PC, MeasureType.CHOL, MeasureType.CHOL_Gen, MeasureType.CHOL_AC, MeasureType.CHOL_PC
                     dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(1).ReadOnly = True
             End Select
 
@@ -241,60 +241,37 @@ Public Class UserProfile
 
             s = s.Replace(","c, "."c) 'replace symbol ,(Chinese version)->.(Insert DB)
 
-            'target setting是由高壓lower up,高壓同收縮壓
-            If setListNo = 0 Then
-                '高壓
+            If setListNo = MeasureType.Glucose Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, False), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(16, False), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(17, False), s})
-            ElseIf setListNo = 1 Then
-                '脈搏
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Glucose_AC, False), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Glucose_PC, False), s})
+            ElseIf setListNo = MeasureType.Ketone Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, False), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(19, False), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(20, False), s})
-            ElseIf setListNo = 2 Then
-                '體重
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Ketone_AC, False), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Ketone_PC, False), s})
+            ElseIf setListNo = MeasureType.CHOL Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, False), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(22, False), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(23, False), s})
-            ElseIf setListNo = 3 Then
-                'BMI
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.CHOL_AC, False), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.CHOL_PC, False), s})
+            ElseIf setListNo = MeasureType.UA Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, False), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(25, False), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(26, False), s})
-            ElseIf setListNo = 4 Then
-                '體脂
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.UA_AC, False), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.UA_PC, False), s})
+            ElseIf setListNo = MeasureType.Lactate Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, False), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(28, False), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(29, False), s})
-            ElseIf setListNo = 5 Then
-                '體水
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Lactate_AC, False), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Lactate_PC, False), s})
+            ElseIf setListNo = MeasureType.Hb Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, False), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(31, False), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(32, False), s})
-            ElseIf setListNo = 6 Then
-                '內臟脂肪
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Hb_AC, False), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Hb_PC, False), s})
+            ElseIf setListNo = MeasureType.HCT Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, False), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(34, False), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(35, False), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.HCT_AC, False), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.HCT_PC, False), s})
             Else
-                ' Only rows tagged 0 to 6 write extra keys. Each copies the same value under two
-                ' more setting numbers (0→16,17; 1→19,20; 2→22,23; 3→25,26; 4→28,29; 5→31,32;
-                ' 6→34,35). Any other row writes just its own key.
+                ' Only the blood measure rows copy the same value under their AC and PC keys too. Any
+                ' other row writes just its own key.
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, False), s})
             End If
 
@@ -304,56 +281,34 @@ Public Class UserProfile
 
             s = s.Replace(","c, "."c) 'replace symbol ,(Chinese version)->.(Insert DB)
 
-            'target setting是由高壓lower up,高壓同收縮壓
-            If setListNo = 0 Then
-                '高壓
+            If setListNo = MeasureType.Glucose Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, True), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(16, True), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(17, True), s})
-            ElseIf setListNo = 1 Then
-                '脈搏
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Glucose_AC, True), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Glucose_PC, True), s})
+            ElseIf setListNo = MeasureType.Ketone Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, True), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(19, True), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(20, True), s})
-            ElseIf setListNo = 2 Then
-                '體重
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Ketone_AC, True), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Ketone_PC, True), s})
+            ElseIf setListNo = MeasureType.CHOL Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, True), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(22, True), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(23, True), s})
-            ElseIf setListNo = 3 Then
-                'BMI
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.CHOL_AC, True), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.CHOL_PC, True), s})
+            ElseIf setListNo = MeasureType.UA Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, True), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(25, True), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(26, True), s})
-            ElseIf setListNo = 4 Then
-                '體脂
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.UA_AC, True), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.UA_PC, True), s})
+            ElseIf setListNo = MeasureType.Lactate Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, True), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(28, True), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(29, True), s})
-            ElseIf setListNo = 5 Then
-                '體水
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Lactate_AC, True), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Lactate_PC, True), s})
+            ElseIf setListNo = MeasureType.Hb Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, True), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(31, True), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(32, True), s})
-            ElseIf setListNo = 6 Then
-                '內臟脂肪
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Hb_AC, True), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.Hb_PC, True), s})
+            ElseIf setListNo = MeasureType.HCT Then
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, True), s})
-                'Lower
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(34, True), s})
-                'Upper
-                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(35, True), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.HCT_AC, True), s})
+                tmp.Rows.Add(New Object() {getUserProfileLoAndUp(MeasureType.HCT_PC, True), s})
             Else
                 tmp.Rows.Add(New Object() {getUserProfileLoAndUp(setListNo, True), s})
             End If
@@ -630,11 +585,11 @@ Public Class UserProfile
                         bCheck = False
                     End If
                     If bCheck Then
-                        ' The row's setting number decides the allowed range. Settings 0, 15, 16
-                        ' and 17 use CheckTypeAndRange, which also supplies the maximum shown in
+                        ' The row's setting number decides the allowed range. The glucose
+                        ' settings use CheckTypeAndRange, which also supplies the maximum shown in
                         ' the message. All others use 0 to 999.
                         Select Case Convert.ToInt32(dataGridView1(0, e.RowIndex).Tag.ToString())
-                            Case 0, 15, 16, 17
+                            Case MeasureType.Glucose, MeasureType.Glucose_Gen, MeasureType.Glucose_AC, MeasureType.Glucose_PC
                                 Dim _max As String = String.Empty
                                 If CheckTypeAndRange(Convert.ToInt32(dataGridView1(0, e.RowIndex).Tag.ToString()), newStr, 0, 255, _max) = False Then
                                     ' The message template carries the placeholders (XxX) and
