@@ -166,10 +166,10 @@ namespace TeldaLor.PcLink.Meter
     /// <summary>Generic blood pressure meter.</summary>
     public class GenBpmMeter : AbstractMeter { public GenBpmMeter(AbstractConnection conn) : base(conn) { } }
 
-    public class Td4243 : AbstractMeter { public Td4243(AbstractConnection c, int a, int b, int d, int e) : base(c) { } }
-    public class Td4222 : AbstractMeter { public Td4222(AbstractConnection c, int a, int b, int d, int e) : base(c) { } }
-    public class Td4227 : AbstractMeter { public Td4227(AbstractConnection c, int a, int b, int d, int e) : base(c) { } }
-    public class Td3018_527 : AbstractMeter { public Td3018_527(AbstractConnection c, int a, int b, int d, int e) : base(c) { } }
+    public class Td4243 : AbstractMeter { public Td4243(AbstractConnection conn, int a, int b, int c, int d) : base(conn) { } }
+    public class Td4222 : AbstractMeter { public Td4222(AbstractConnection conn, int a, int b, int c, int d) : base(conn) { } }
+    public class Td4227 : AbstractMeter { public Td4227(AbstractConnection conn, int a, int b, int c, int d) : base(conn) { } }
+    public class Td3018_527 : AbstractMeter { public Td3018_527(AbstractConnection conn, int a, int b, int c, int d) : base(conn) { } }
 
     public static class MeterManager
     {
@@ -188,5 +188,5 @@ namespace TeldaLor.PcLink.Meter
 
 namespace TeldaLor.PcLink.Meter.Record
 {
-    public class Td3213 : AbstractMeter { public Td3213(AbstractConnection c, int a, int b, int d, int e) : base(c) { } }
+    public class Td3213 : AbstractMeter { public Td3213(AbstractConnection conn, int a, int b, int c, int d) : base(conn) { } }
 }
